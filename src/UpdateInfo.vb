@@ -1,0 +1,64 @@
+''' <summary>
+''' One release-notes entry. The version and header may be Nothing until Repository validates them.
+''' </summary>
+Public Class UpdateInfo
+
+    Private version As String
+    Private header As String
+    Private debbugContentsList As ArrayList = New ArrayList
+    Private changeRequestContentsList As ArrayList = New ArrayList
+
+    Sub New(ByVal version As String)
+        Me.version = version
+    End Sub
+
+    Public Sub setHeader(ByVal header As String)
+        Me.header = header
+    End Sub
+
+    Public Sub addDebbugContentsList(ByVal content As String)
+        debbugContentsList.Add(content)
+    End Sub
+
+    Public Sub addChangeRequestContentsList(ByVal content As String)
+        changeRequestContentsList.Add(content)
+    End Sub
+
+    ''' <summary>
+    ''' The getters have no declared type, so callers compare their results late-bound as strings.
+    ''' </summary>
+    Public Function getVersion()
+        Return version
+    End Function
+
+    Public Function getHeader()
+        Return header
+    End Function
+
+    Public Function getDebuggContents() As ArrayList
+        Return debbugContentsList
+    End Function
+
+    Public Function getChangeRequestContents() As ArrayList
+        Return changeRequestContentsList
+    End Function
+
+End Class
+
+''' <summary>
+''' Sorts in descending order, so the greater version string comes first.
+''' </summary>
+Public Class UpdateInfoComparer
+    Implements IComparer
+    ''' <summary>
+    ''' right is the first argument and left the second; a negative result places right before left.
+    ''' </summary>
+    Public Function Compare(ByVal right As Object, ByVal left As Object) As Integer Implements IComparer.Compare
+        If CType(right, UpdateInfo).getVersion() > CType(left, UpdateInfo).getVersion() Then
+            Return -1
+        ElseIf CType(right, UpdateInfo).getVersion() < CType(left, UpdateInfo).getVersion() Then
+            Return 1
+        End If
+        Return 0
+    End Function
+End Class
