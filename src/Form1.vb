@@ -39,7 +39,7 @@ Public Class Form1
 
     Public Const TMP_DIR As String = "tmp"
     Public Const DATA_DIR As String = "data"
-    Private Const DLL_NAME As String = "Ionic.Zip.dll"
+    Private Const DLL_NAME As String = "DotNetZip.dll"
 
     '設定変更時の初期値。後でセットする。
     Public DOWNLOAD_FOLDER_PATH As String = System.IO.Directory.GetCurrentDirectory & "\downloaded\"

@@ -177,7 +177,7 @@ Public Class ProgressDialog
                 progressValue += 1
                 Invoke(setCurrentProgressValueMethod, progressValue)
 
-                Using zip As ZipFile = ZipFile.Read(zipPath, System.Text.Encoding.GetEncoding("shift_jis"))
+                Using zip As ZipFile = ZipFile.Read(zipPath, New ReadOptions With {.Encoding = System.Text.Encoding.GetEncoding("shift_jis")})
                     For Each e As Ionic.Zip.ZipEntry In zip
                         getTmpFilePath(e.FileName)
                         e.Extract(tmpDir)

@@ -69,7 +69,7 @@ Public Class SDMessage
     ''' <summary>
     ''' Performs the same "$1" substitution as above but returns the text instead of showing it.
     ''' </summary>
-    Public Function getMessage(ByVal msgCode As Integer, ByVal msgObject As String) As String
+    Public Function getMessage(ByVal msgCode As Integer, Optional ByVal msgObject As String = "") As String
         Dim baseMsg As Object = MSG_MAP.Item(msgCode)
         baseMsg = Replace(baseMsg, "$1", msgObject)
 
