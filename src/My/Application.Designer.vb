@@ -13,6 +13,8 @@ Namespace My
             Me.EnableVisualStyles = True
             Me.SaveMySettingsOnExit = True
             Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+            'Mono は終了時にログを書き出さないため、書くたびにファイルへ送る。
+            Me.Log.DefaultFileLogWriter.AutoFlush = True
         End Sub
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _

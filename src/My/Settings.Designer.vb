@@ -26,6 +26,13 @@ Namespace My
 #End If
 #End Region
 
+        'Mono は既定値のままの設定を空の値で保存するため、保存の前にすべての値を設定し直す。
+        Private Sub MySettings_SettingsSaving(ByVal sender As Global.System.Object, ByVal e As Global.System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
+            For Each value As Global.System.Configuration.SettingsPropertyValue In Me.PropertyValues
+                value.PropertyValue = value.PropertyValue
+            Next
+        End Sub
+
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
 
