@@ -256,6 +256,6 @@ Public Class ProgressDialog
     Private Delegate Sub setProgressMaximumDelegate(ByVal value As Integer)
     Private Delegate Sub disposeDelegate()
     Private Sub disposeForm()
-        Dispose()
+        Close()
     End Sub
 End Class
