@@ -1,5 +1,7 @@
 Public Class SDLog
     Private Shared logOutPath As String
+	'ワーカースレッドの My.Application は別の Log を作り、Mono ではそれが同じログファイルを開けないため、最初の Log を使い続ける。
+	Private Shared ReadOnly applicationLog As Logging.Log = My.Application.Log
 
 	Shared Sub init(ByVal logOutPath As String)
 		logOutPath = logOutPath
@@ -10,7 +12,7 @@ Public Class SDLog
 	''' </summary>
 	Shared Sub writeLog(ByVal msg As String)
 		Try
-			My.Application.Log.WriteEntry("[" & DateTime.Now & "] " & msg)
+			applicationLog.WriteEntry("[" & DateTime.Now & "] " & msg)
 		Catch ex As Exception
 			'何もしない
 		End Try
@@ -20,8 +22,8 @@ Public Class SDLog
 		Try
 			' The exception is written twice: once as an exception entry and once as a timestamped
 			' text line.
-			My.Application.Log.WriteException(ex)
-			My.Application.Log.WriteEntry("[" & DateTime.Now & "] " & ex.ToString)
+			applicationLog.WriteException(ex)
+			applicationLog.WriteEntry("[" & DateTime.Now & "] " & ex.ToString)
 		Catch e As Exception
 			'何もしない
 		End Try
