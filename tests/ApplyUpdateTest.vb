@@ -24,12 +24,14 @@ Public Class ApplyUpdateTest
         Dim server As Repository = site.loadServerRepository("<game identifier=""stardustMemories"" name=""n"" version=""1.0.00"" lastUpdate=""2010/09/01 00:00"">" &
             "<patch version=""1.0.00"" url=""patches/patch1.zip"" name=""patch1.zip""/></game>", local, "stardustMemories")
 
-        ' Form1.showProgress と同じ渡し方
-        Using dialog As New ProgressDialog
+        ' Form1.showProgress と同じ渡し方。終わった後、持ち主のウィンドウは使えるままであること。
+        Using owner As New Windows.Forms.Form, dialog As New ProgressDialog
+            owner.Show()
             dialog.setPatchInfoList(server.getPatchList("stardustMemories"))
             dialog.setTmpDirectory(site.Dir & "\" & Form1.TMP_DIR)
             dialog.setDataDirectory(site.Dir & "\" & Form1.DATA_DIR)
-            dialog.ShowDialog()
+            dialog.ShowDialog(owner)
+            Assert.True(owner.Enabled)
         End Using
 
         Dim dataDir As String = Path.Combine(site.Dir, "data")
