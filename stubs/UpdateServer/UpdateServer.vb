@@ -72,7 +72,10 @@ Public Class UpdateServer
 
         Dim game As XmlElement = Nothing
         For Each candidate As XmlElement In catalog.GetElementsByTagName("game")
-            If candidate.GetAttribute("identifier") = gameId Then game = candidate
+            If candidate.GetAttribute("identifier") = gameId Then
+                game = candidate
+                Exit For
+            End If
         Next
         If game Is Nothing Then Return Nothing
 
