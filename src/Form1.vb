@@ -170,7 +170,7 @@ Public Class Form1
 
             Call writeLog(serverRepository.getGameTitle(gameIdentifier))
 
-            If localRepository.getGameVersion(gameIdentifier) < serverRepository.getGameVersion(gameIdentifier) Then
+            If New Version(localRepository.getGameVersion(gameIdentifier)) < New Version(serverRepository.getGameVersion(gameIdentifier)) Then
                 message.showOkMessage(CODE_CAN_UPDATE_FILE)
                 LabelValueState.Text = STATE_UPDATE_AVAILABLE
                 LabelValueNewVersion.Text = serverRepository.getGameVersion(gameIdentifier)

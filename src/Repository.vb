@@ -154,7 +154,7 @@ Public Class Repository
 
         Next
 
-        ' Versions are compared as text, not as numbers.
+        ' Versions are compared part by part as numbers.
         updateInfoList.Sort(New UpdateInfoComparer)
 
         ' Each entry is emitted as its header line, then the bug-fix heading and its items, a

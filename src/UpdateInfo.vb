@@ -25,7 +25,7 @@ Public Class UpdateInfo
     End Sub
 
     ''' <summary>
-    ''' The getters have no declared type, so callers compare their results late-bound as strings.
+    ''' The getters have no declared type, so callers convert their results late-bound.
     ''' </summary>
     Public Function getVersion()
         Return version
@@ -46,7 +46,7 @@ Public Class UpdateInfo
 End Class
 
 ''' <summary>
-''' Sorts in descending order, so the greater version string comes first.
+''' Sorts in descending order, so the greater version comes first. Versions compare part by part as numbers.
 ''' </summary>
 Public Class UpdateInfoComparer
     Implements IComparer
@@ -54,9 +54,9 @@ Public Class UpdateInfoComparer
     ''' right is the first argument and left the second; a negative result places right before left.
     ''' </summary>
     Public Function Compare(ByVal right As Object, ByVal left As Object) As Integer Implements IComparer.Compare
-        If CType(right, UpdateInfo).getVersion() > CType(left, UpdateInfo).getVersion() Then
+        If New Version(CType(right, UpdateInfo).getVersion()) > New Version(CType(left, UpdateInfo).getVersion()) Then
             Return -1
-        ElseIf CType(right, UpdateInfo).getVersion() < CType(left, UpdateInfo).getVersion() Then
+        ElseIf New Version(CType(right, UpdateInfo).getVersion()) < New Version(CType(left, UpdateInfo).getVersion()) Then
             Return 1
         End If
         Return 0

@@ -13,16 +13,21 @@ Public Class UpdateCheckTest
 
     <Fact>
     Public Sub CheckFindsTheNewerVersionAndItsNotesNewestFirst()
-        Dim local As New Repository(Path.Combine(site.Dir, "repository.xml"))
-        Dim server As Repository = site.loadServerRepository("<game identifier=""stardustMemories"" name=""n"" version=""1.0.00"" lastUpdate=""2010/09/01 00:00"">" &
+        ' 版の各部は数として比べる (0.10.00 は 0.9.00 より新しい)。
+        site.loadServerRepository("<game identifier=""stardustMemories"" name=""n"" version=""0.10.00"" lastUpdate=""2010/09/01 00:00"">" &
             updateInfo("0.9.10", "<content type=""debugg"">バグ1</content>") &
-            updateInfo("1.0.00", "<content type=""change order"">変更1</content>", "<content type=""debugg"">バグ2</content>", "<content type=""change order"">変更2</content>") &
-            "</game>", local, "stardustMemories")
+            updateInfo("0.10.00", "<content type=""change order"">変更1</content>", "<content type=""debugg"">バグ2</content>", "<content type=""change order"">変更2</content>") &
+            "</game>", New Repository(Path.Combine(site.Dir, "repository.xml")), "stardustMemories")
 
-        Assert.True(local.getGameVersion("stardustMemories") < server.getGameVersion("stardustMemories"))
-        Assert.Equal(String.Join(vbNewLine, "Ver1.0.00", "■バグ修正", "バグ2", "", "■仕様変更", "変更1", "変更2", "",
-                                 "Ver0.9.10", "■バグ修正", "バグ1", "", "■仕様変更", "", ""),
-                     server.getGameUpdateInfo("stardustMemories"))
+        Using form As Form1 = site.showForm1()
+            form.Button1.PerformClick()
+            Assert.Equal({"INFO2"}, site.Captions)
+            Assert.Equal("0.10.00", form.LabelValueNewVersion.Text)
+            Assert.True(form.ButtonValueUpdate.Enabled)
+            Assert.Equal(String.Join(vbNewLine, "Ver0.10.00", "■バグ修正", "バグ2", "", "■仕様変更", "変更1", "変更2", "",
+                                     "Ver0.9.10", "■バグ修正", "バグ1", "", "■仕様変更", "", ""),
+                         form.TextBoxValueUpdateDetail.Text)
+        End Using
     End Sub
 
     <Fact>

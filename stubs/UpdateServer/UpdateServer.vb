@@ -63,7 +63,7 @@ Public Class UpdateServer
         End Try
     End Sub
 
-    ' ゲーム G の情報と、V より新しい (クライアントと同じく文字列で比べて大きい) updateInfo と patch だけを返す。
+    ' ゲーム G の情報と、V より新しい (クライアントと同じく System.Version で比べて大きい) updateInfo と patch だけを返す。
     Private Function answerVersionInfo(ByVal request As HttpListenerRequest) As Byte()
         Dim gameId As String = request.QueryString("gameid")
         Dim version As String = request.QueryString("version")
@@ -88,7 +88,7 @@ Public Class UpdateServer
         Dim baseUri As New Uri(request.Url.GetLeftPart(UriPartial.Authority) & "/")
         For Each child As XmlNode In game.ChildNodes
             Dim entry As XmlElement = TryCast(child, XmlElement)
-            If entry Is Nothing OrElse String.CompareOrdinal(entry.GetAttribute("version"), version) <= 0 Then Continue For
+            If entry Is Nothing OrElse Not entry.HasAttribute("version") OrElse New Version(entry.GetAttribute("version")) <= New Version(version) Then Continue For
             Dim copy As XmlElement = CType(answer.ImportNode(entry, True), XmlElement)
             If copy.Name = "patch" AndAlso copy.HasAttribute("url") Then
                 copy.SetAttribute("url", New Uri(baseUri, copy.GetAttribute("url")).ToString())
