@@ -51,6 +51,7 @@ Public Class Form1
     Private gameIdentifier As String
 
     Private isUpdateWithLoad As Boolean = False
+    Private isUpdated As Boolean = False
 
     '***************************************************
     'メソッド
@@ -228,6 +229,7 @@ Public Class Form1
 
             'アップデートを開始する。
             Call startUpdate()
+            If Not isUpdated Then Exit Sub
 
             '更新開始に伴い、更新ボタンを使用不能に
             ButtonValueUpdate.Enabled = False
@@ -283,7 +285,7 @@ Public Class Form1
         dialog.setTmpDirectory(My.Application.Info.DirectoryPath.ToString & "\" & TMP_DIR)
         dialog.setDataDirectory(My.Application.Info.DirectoryPath.ToString & "\" & DATA_DIR)
 
-        dialog.ShowDialog(Me)
+        isUpdated = (dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK)
     End Sub
 
 End Class

@@ -17,6 +17,8 @@ Public Class ProgressDialog
     Private tmpDir As String
     Private dataDir As String
     Private progressValue As Integer
+    Private isUpdated As Boolean = False
+    Private isFinished As Boolean = False
 
     Private updateThread As Thread
 
@@ -67,6 +69,7 @@ Public Class ProgressDialog
         Try
             Invoke(setProgressMaximumMethod, patchInfoList.Count * 2)
             progressValue = 0
+            If Directory.Exists(tmpDir) Then Directory.Delete(tmpDir, True)
             Directory.CreateDirectory(tmpDir)
             downloadFiles()
             Invoke(setDownloadStateLabelMethod, "完了")
@@ -75,10 +78,15 @@ Public Class ProgressDialog
             SDLog.writeLog(tmpDir + "を削除します。")
             Directory.Delete(tmpDir, True)
             SDLog.writeLog("アップデートが完了しました。")
+            isUpdated = True
         Catch ex As SDException
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(ex.getErrorCode, ex.Message))
         Catch ex As System.IO.IOException
+            Dim sdEx = New SDException(205)
+            msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
+            SDLog.writeLog(ex)
+            SDLog.writeLog(msg.getMessage(sdEx.getErrorCode, ex.ToString))
         Catch ex As System.UnauthorizedAccessException
             Dim sdEx = New SDException(205)
             msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
@@ -149,18 +157,21 @@ Public Class ProgressDialog
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.Message))
+            Throw sdEx
         Catch ex As System.IO.IOException
             Dim sdEx = New SDException(207)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.Message))
+            Throw sdEx
         Catch ex As System.Exception
             Dim sdEx = New SDException(201)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.ToString))
+            Throw sdEx
         End Try
 
     End Sub
@@ -191,6 +202,7 @@ Public Class ProgressDialog
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.Message))
+            Throw sdEx
         End Try
 
 
@@ -256,6 +268,12 @@ Public Class ProgressDialog
     Private Delegate Sub setProgressMaximumDelegate(ByVal value As Integer)
     Private Delegate Sub disposeDelegate()
     Private Sub disposeForm()
+        isFinished = True
+        If isUpdated Then DialogResult = Windows.Forms.DialogResult.OK
         Close()
+    End Sub
+    '更新中は閉じない。作業スレッドが閉じたダイアログを呼ぶと落ちるため、終わったら disposeForm が閉じる。
+    Private Sub ProgressDialog_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        e.Cancel = Not isFinished
     End Sub
 End Class

@@ -24,13 +24,14 @@ Public Class ApplyUpdateTest
         Dim server As Repository = site.loadServerRepository("<game identifier=""stardustMemories"" name=""n"" version=""1.0.00"" lastUpdate=""2010/09/01 00:00"">" &
             "<patch version=""1.0.00"" url=""patches/patch1.zip"" name=""patch1.zip""/></game>", local, "stardustMemories")
 
-        ' Form1.showProgress と同じ渡し方。終わった後、持ち主のウィンドウは使えるままであること。
+        ' Form1.showProgress と同じ渡し方。更新中に閉じようとしても最後まで続き、終わった後、持ち主のウィンドウは使えるままであること。
         Using owner As New Windows.Forms.Form, dialog As New ProgressDialog
             owner.Show()
             dialog.setPatchInfoList(server.getPatchList("stardustMemories"))
             dialog.setTmpDirectory(site.Dir & "\" & Form1.TMP_DIR)
             dialog.setDataDirectory(site.Dir & "\" & Form1.DATA_DIR)
-            dialog.ShowDialog(owner)
+            owner.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
+            Assert.Equal(DialogResult.OK, dialog.ShowDialog(owner))
             Assert.True(owner.Enabled)
         End Using
 
@@ -45,6 +46,30 @@ Public Class ApplyUpdateTest
         Dim saved As New Repository(repositoryPath)
         Assert.Equal("1.0.00", saved.getGameVersion("stardustMemories"))
         Assert.Equal("2010/09/01 00:00", saved.getGameLastUpdate("stardustMemories"))
+    End Sub
+
+    <Fact>
+    Public Sub FailedDownloadInstallsNothingAndRecordsNoVersion()
+        Directory.CreateDirectory(Path.Combine(site.SiteDir, "patches"))
+        Using zip As New ZipFile
+            zip.AddEntry("patch1/save.txt", "1.0.00")
+            zip.Save(Path.Combine(site.SiteDir, "patches", "patch1.zip"))
+        End Using
+        ' 二つ目のパッチはサーバにない (404)。
+        site.loadServerRepository("<game identifier=""stardustMemories"" name=""n"" version=""1.0.00"" lastUpdate=""2010/09/01 00:00"">" &
+            "<patch version=""1.0.00"" url=""patches/patch1.zip"" name=""patch1.zip""/><patch version=""1.0.00"" url=""patches/patch2.zip"" name=""patch2.zip""/></game>",
+            New Repository(Path.Combine(site.Dir, "repository.xml")), "stardustMemories")
+
+        Using form As Form1 = site.showForm1()
+            form.Button1.PerformClick()
+            form.ButtonValueUpdate.PerformClick()
+            Assert.Equal({"INFO2", "ERROR201"}, site.Captions)
+            Assert.True(form.ButtonValueUpdate.Enabled)
+            Assert.Equal("0.9.00", form.LabelValuePreVersion.Text)
+        End Using
+        Dim exeDir As String = Global.HoshikuzuUpdater.My.MyProject.Application.Info.DirectoryPath
+        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(exeDir, "data")))
+        Assert.False(File.Exists(Path.Combine(exeDir, "repository.xml")))
     End Sub
 
     <Fact>
