@@ -66,12 +66,14 @@ Public Class Form1
             writeLog("【Start】星屑アップデータを開始します。")
             '設定情報の読み込み
             loadSettings()
+            isModified = False
+            ButtonSettingApply.Enabled = False
 
             'データフォルダの存在チェック
             If Not System.IO.Directory.Exists(My.Application.Info.DirectoryPath & "\" & DATA_DIR) Then
                 message.showErrorMessage(CODE_NO_GAME_DATA)
                 Call writeLog(message.getMessage(CODE_NO_GAME_DATA))
-                Call Me.Dispose()
+                Call Me.Close()
                 Exit Sub
             End If
 
@@ -79,15 +81,12 @@ Public Class Form1
             If Not System.IO.File.Exists(My.Application.Info.DirectoryPath & "\" & DLL_NAME) Then
                 message.showErrorMessage(CODE_NO_DLL_FILE, DLL_NAME)
                 Call writeLog(message.getMessage(CODE_NO_DLL_FILE, DLL_NAME))
-                Call Me.Dispose()
+                Call Me.Close()
                 Exit Sub
             End If
 
             '保存されているレポジトリを読み込む
             Call loadRepository()
-
-            isModified = False
-            ButtonSettingApply.Enabled = False
 
             'すぐに接続する設定になっていたら更新情報をサーバから取得する。
             If (isUpdateWithLoad) Then
@@ -98,11 +97,11 @@ Public Class Form1
             message.showErrorMessage(sdEx.getErrorCode())
             Call writeLog(sdEx)
             Call writeLog(message.getMessage(sdEx.getErrorCode()))
-            Call Me.Dispose()
+            Call Me.Close()
         Catch ex As Exception
             message.showErrorMessage("プログラムエラーが発生しました。" & vbLf & "ログを開発元に送付すると、不具合が修正されるかもしれません。" & vbLf & vbLf & "【詳細】" & ex.Message)
             Call writeLog(ex)
-            Call Me.Dispose()
+            Call Me.Close()
         End Try
 
     End Sub
