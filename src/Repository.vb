@@ -265,7 +265,7 @@ Public Class Repository
     ''' </summary>
     Private Function getNode(ByVal tagName As String, ByVal index As Integer) As XmlNode
         Dim rootNodes As XmlNodeList = document.GetElementsByTagName(tagName)
-        If rootNodes Is Nothing Or rootNodes.Count < index Then
+        If rootNodes Is Nothing Or rootNodes.Count <= index Then
             Throw New SDException(CODE_INVALID_REPOSITORY)
         End If
         Return rootNodes(index)

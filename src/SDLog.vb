@@ -4,7 +4,7 @@ Public Class SDLog
 	Private Shared ReadOnly applicationLog As Logging.Log = My.Application.Log
 
 	Shared Sub init(ByVal logOutPath As String)
-		logOutPath = logOutPath
+		SDLog.logOutPath = logOutPath
 	End Sub
 
 	''' <summary>
