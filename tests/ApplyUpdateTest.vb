@@ -67,9 +67,8 @@ Public Class ApplyUpdateTest
             Assert.True(form.ButtonValueUpdate.Enabled)
             Assert.Equal("0.9.00", form.LabelValuePreVersion.Text)
         End Using
-        Dim exeDir As String = Global.HoshikuzuUpdater.My.MyProject.Application.Info.DirectoryPath
-        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(exeDir, "data")))
-        Assert.False(File.Exists(Path.Combine(exeDir, "repository.xml")))
+        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(site.ExeDir, "data")))
+        Assert.False(File.Exists(Path.Combine(site.ExeDir, "repository.xml")))
     End Sub
 
     <Fact>

@@ -12,6 +12,8 @@ Public Class TestSite
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Public ReadOnly SiteDir As String = Path.Combine(Dir, "site")
     Public ReadOnly ServerUrl As String = "http://127.0.0.1:" & freePort() & "/"
+    ' Form1 が data と repository.xml を探す場所 (本体の My.Application.Info.DirectoryPath)
+    Public ReadOnly ExeDir As String = Global.HoshikuzuUpdater.My.MyProject.Application.Info.DirectoryPath
     Public ReadOnly Captions As New List(Of String)
     Private server As Global.UpdateServer.UpdateServer
     Private ReadOnly boxCloser As Threading.Timer
@@ -37,16 +39,14 @@ Public Class TestSite
         End SyncLock
     End Sub
 
-    ' 本体の exe と同じく My.Application.Info.DirectoryPath に data と DotNetZip.dll を置き、
-    ' このサイトを接続先にして Form1 を開く。
+    ' 本体の exe と同じく ExeDir に data と DotNetZip.dll を置き、このサイトを接続先にして Form1 を開く。
     Public Function showForm1() As Form1
-        Dim exeDir As String = Global.HoshikuzuUpdater.My.MyProject.Application.Info.DirectoryPath
         For Each old As String In {"data", "tmp"}
-            If Directory.Exists(Path.Combine(exeDir, old)) Then Directory.Delete(Path.Combine(exeDir, old), True)
+            If Directory.Exists(Path.Combine(ExeDir, old)) Then Directory.Delete(Path.Combine(ExeDir, old), True)
         Next
-        File.Delete(Path.Combine(exeDir, "repository.xml"))
-        Directory.CreateDirectory(Path.Combine(exeDir, "data"))
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DotNetZip.dll"), Path.Combine(exeDir, "DotNetZip.dll"), True)
+        File.Delete(Path.Combine(ExeDir, "repository.xml"))
+        Directory.CreateDirectory(Path.Combine(ExeDir, "data"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DotNetZip.dll"), Path.Combine(ExeDir, "DotNetZip.dll"), True)
         Global.HoshikuzuUpdater.My.MySettings.Default.server = ServerUrl
         Global.HoshikuzuUpdater.My.MySettings.Default.autoReception = False
         Dim form As New Form1
