@@ -160,7 +160,7 @@ Public Class Form1
     'サーバへの接続要求を行うメソッド
     Private Sub confirmUpdate()
         'サーバ上のレポジトリのURLを生成。
-        Dim repositoryURL As String = TextBoxValueServer.Text & "services/GetNewVersionInfo.php?gameid=" & _
+        Dim repositoryURL As String = TextBoxValueServer.Text & REPOSITORY_NAME & "?gameid=" & _
             gameIdentifier & "&version=" & localRepository.getGameVersion(gameIdentifier)
         Dim message As New SDMessage
         Dim reader As System.IO.StreamReader = Nothing
@@ -184,7 +184,7 @@ Public Class Form1
         Catch sdEx As SDException
             Dim errorcode As Integer
 
-            If sdEx.getErrorCode = 101 Then
+            If sdEx.getErrorCode = Repository.CODE_NO_REPOSITORY Then
                 errorcode = CODE_SERVER_REPOSITORY_NOT_FOUND
                 message.showErrorMessage(errorcode, repositoryURL)
             ElseIf sdEx.getErrorCode = CODE_SERVER_ERROR_RECEIVED Then

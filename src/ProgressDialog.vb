@@ -83,17 +83,17 @@ Public Class ProgressDialog
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(ex.getErrorCode, ex.Message))
         Catch ex As System.IO.IOException
-            Dim sdEx = New SDException(205)
+            Dim sdEx = New SDException(Form1.CODE_CAN_NOT_DELETE_FILE)
             msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode, ex.ToString))
         Catch ex As System.UnauthorizedAccessException
-            Dim sdEx = New SDException(205)
+            Dim sdEx = New SDException(Form1.CODE_CAN_NOT_DELETE_FILE)
             msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode, ex.ToString))
         Catch ex As System.Exception
-            Dim sdEx = New SDException(900)
+            Dim sdEx = New SDException(Form1.CODE_INTERNAL_ERROR)
             msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode, ex.ToString))
@@ -152,21 +152,21 @@ Public Class ProgressDialog
                 End Try
             Next
         Catch ex As WebException
-            Dim sdEx = New SDException(201)
+            Dim sdEx = New SDException(Form1.CODE_SERVER_ERROR_RECEIVED)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.Message))
             Throw sdEx
         Catch ex As System.IO.IOException
-            Dim sdEx = New SDException(207)
+            Dim sdEx = New SDException(Form1.CODE_CAN_NOT_WRITE_FILE)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(sdEx.getErrorCode(), ex.Message))
             Throw sdEx
         Catch ex As System.Exception
-            Dim sdEx = New SDException(201)
+            Dim sdEx = New SDException(Form1.CODE_SERVER_ERROR_RECEIVED)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)
@@ -197,7 +197,7 @@ Public Class ProgressDialog
                 End Using
             Next
         Catch ex As System.Exception
-            Dim sdEx = New SDException(208)
+            Dim sdEx = New SDException(Form1.CODE_FAILED_TO_UNZIP)
 
             msg.showErrorMessage(sdEx.getErrorCode(), ex.Message)
             SDLog.writeLog(ex)

@@ -75,7 +75,7 @@ Public Class Repository
         Catch e As NotSupportedException
             Throw New SDException(CODE_NO_REPOSITORY)
         Catch ex As Net.WebException
-				Throw New SDException(201, ex)
+				Throw New SDException(Form1.CODE_SERVER_ERROR_RECEIVED, ex)
         Catch ex As Exception
             Throw New SDException(CODE_INVALID_REPOSITORY)
         End Try
@@ -148,7 +148,7 @@ Public Class Repository
 
                 ' And binds tighter than Or, so the entry is rejected when the version is missing,
                 ' when the header is missing, or when both content lists are empty.
-                If info.getVersion() Is Nothing Or info.getHeader() Is Nothing Or info.getDebuggContents.Count = 0 And info.getChangeRequestContents.Count = 0 Then Throw New SDException(300)
+                If info.getVersion() Is Nothing Or info.getHeader() Is Nothing Or info.getDebuggContents.Count = 0 And info.getChangeRequestContents.Count = 0 Then Throw New SDException(Form1.CODE_INVALID_SERVER_REPOSITORY)
                 updateInfoList.Add(info)
             End If
 
@@ -207,7 +207,7 @@ Public Class Repository
                     End If
                 Next
 
-                If patch.getVersion() Is Nothing Or patch.getUrl() Is Nothing Then Throw New SDException(300)
+                If patch.getVersion() Is Nothing Or patch.getUrl() Is Nothing Then Throw New SDException(Form1.CODE_INVALID_SERVER_REPOSITORY)
                 patchList.Add(patch)
             End If
         Next
