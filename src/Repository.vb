@@ -238,10 +238,10 @@ Public Class Repository
         Else
             ' New file entries are always appended under the first game element, whichever game
             ' they belong to.
-            Dim gameNode As XmlElement = document.CreateElement(FILE_TAG_NAME)
-            gameNode.SetAttribute(FILE_ATTR_PATH, path)
-            gameNode.SetAttribute(FILE_ATTR_VERSION, CStr(version))
-            getNode(GAME_TAG_NAME, 0).AppendChild(gameNode)
+            Dim fileNode As XmlElement = document.CreateElement(FILE_TAG_NAME)
+            fileNode.SetAttribute(FILE_ATTR_PATH, path)
+            fileNode.SetAttribute(FILE_ATTR_VERSION, CStr(version))
+            getNode(GAME_TAG_NAME, 0).AppendChild(fileNode)
         End If
     End Sub
 

@@ -50,13 +50,10 @@ End Class
 ''' </summary>
 Public Class UpdateInfoComparer
     Implements IComparer
-    ''' <summary>
-    ''' right is the first argument and left the second; a negative result places right before left.
-    ''' </summary>
-    Public Function Compare(ByVal right As Object, ByVal left As Object) As Integer Implements IComparer.Compare
-        If New Version(CType(right, UpdateInfo).getVersion()) > New Version(CType(left, UpdateInfo).getVersion()) Then
+    Public Function Compare(ByVal left As Object, ByVal right As Object) As Integer Implements IComparer.Compare
+        If New Version(CType(left, UpdateInfo).getVersion()) > New Version(CType(right, UpdateInfo).getVersion()) Then
             Return -1
-        ElseIf New Version(CType(right, UpdateInfo).getVersion()) < New Version(CType(left, UpdateInfo).getVersion()) Then
+        ElseIf New Version(CType(left, UpdateInfo).getVersion()) < New Version(CType(right, UpdateInfo).getVersion()) Then
             Return 1
         End If
         Return 0
