@@ -163,7 +163,6 @@ Public Class Form1
         Dim repositoryURL As String = TextBoxValueServer.Text & REPOSITORY_NAME & "?gameid=" & _
             gameIdentifier & "&version=" & localRepository.getGameVersion(gameIdentifier)
         Dim message As New SDMessage
-        Dim reader As System.IO.StreamReader = Nothing
         Try
             Call writeLog(repositoryURL & "を取得します。")
             serverRepository = New Repository(repositoryURL)
@@ -214,10 +213,6 @@ Public Class Form1
             Call writeLog(ex)
             Call writeLog(message.getMessage(wrappedException.getErrorCode(), ex.ToString))
 
-        Finally
-            If Not IsNothing(reader) Then
-                reader.Close()
-            End If
         End Try
 
     End Sub
@@ -281,8 +276,8 @@ Public Class Form1
         Dim dialog As New ProgressDialog
 
         dialog.setPatchInfoList(patchInfoList)
-        dialog.setTmpDirectory(My.Application.Info.DirectoryPath.ToString & "\" & TMP_DIR)
-        dialog.setDataDirectory(My.Application.Info.DirectoryPath.ToString & "\" & DATA_DIR)
+        dialog.setTmpDirectory(My.Application.Info.DirectoryPath & "\" & TMP_DIR)
+        dialog.setDataDirectory(My.Application.Info.DirectoryPath & "\" & DATA_DIR)
 
         isUpdated = (dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK)
     End Sub

@@ -195,8 +195,6 @@ Public Class Repository
             If patchInfoNode.Name = PATCH_TAG_NAME Then
                 Dim attributes As XmlAttributeCollection = patchInfoNode.Attributes
                 Dim patch As PatchInfo = New PatchInfo
-                Dim name As String = Nothing
-                Dim version As String = Nothing
                 For Each attribute As XmlAttribute In attributes
                     If attribute.Name = PATCH_ATTR_VERSION Then
                         patch.setVersion(attribute.Value)
