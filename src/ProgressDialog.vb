@@ -82,12 +82,7 @@ Public Class ProgressDialog
         Catch ex As SDException
             SDLog.writeLog(ex)
             SDLog.writeLog(msg.getMessage(ex.getErrorCode, ex.Message))
-        Catch ex As System.IO.IOException
-            Dim sdEx = New SDException(Form1.CODE_CAN_NOT_DELETE_FILE)
-            msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
-            SDLog.writeLog(ex)
-            SDLog.writeLog(msg.getMessage(sdEx.getErrorCode, ex.ToString))
-        Catch ex As System.UnauthorizedAccessException
+        Catch ex As System.Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is System.UnauthorizedAccessException
             Dim sdEx = New SDException(Form1.CODE_CAN_NOT_DELETE_FILE)
             msg.showErrorMessage(sdEx.getErrorCode, ex.Message)
             SDLog.writeLog(ex)
